@@ -198,7 +198,7 @@ Partial Public Class FrameMenu
         Dim SqlCmd As String
         Dim UpPermissionDeleted As Integer
 
-        SqlCmd = "Select * From ProgramPropertyValue Where ProgramTypeID = " & CStr(1) & " AND PropertyID = " & CStr(140) & " AND  PropertyValue = 2 "
+        SqlCmd = "Select * From ProgramPropertyValue Where ProgramTypeID = 1 AND PropertyID = 140 AND  PropertyValue = 2 "
 
         dt = ObjDB.List(SqlCmd, ObjCnn)
         If dt.Rows.Count = 0 Then
@@ -308,8 +308,7 @@ Partial Public Class FrameMenu
         End If
 
         'system property
-        SqlCmd = CStr(120) & ", " & CStr(73) & ", " & CStr(23) & ", " & _
-                 CStr(108) & ", 1008, " & CStr(151)
+        SqlCmd = "120, 73, 23, 108, 1008, 151"
         ' One query covers properties 120, 73, 23, 108, 1008 and 151. A property that is missing,
         ' deleted in ProgramProperty, or has a value of 0 counts as off.
         dtProperty = GetProgramPropertyValueForCheckPermission(SqlCmd)
