@@ -67,7 +67,7 @@ Partial Public Class FrameMenu
             ' the database, and ListAllMenu only returns items with Deleted = 0.
             CheckAndRemoveMenuPermission(objCnn, objDB)
 
-            Call InitaialMenuGroupAndAllMenuDataTable()
+            Call InitialMenuGroupAndAllMenuDataTable()
         End If
 
     End Sub
@@ -104,7 +104,7 @@ Partial Public Class FrameMenu
     ''' dtAllMenu being ordered by group, so that items of the same group are adjacent. For example,
     ''' groups 5,5,7 give the group rows 5 and 7.
     ''' </summary>
-    Sub InitaialMenuGroupAndAllMenuDataTable()
+    Sub InitialMenuGroupAndAllMenuDataTable()
         Dim dtMenuGroup As New DataTable
 
         Dim dtItem As DataRow
@@ -238,7 +238,7 @@ Partial Public Class FrameMenu
 
 
         ' The group ordering here is what lets the group loop in
-        ' InitaialMenuGroupAndAllMenuDataTable treat each run of equal group IDs as one group.
+        ' InitialMenuGroupAndAllMenuDataTable treat each run of equal group IDs as one group.
         SQL = SQL & " ORDER BY c.PermissionGroupOrder, c.PermissionGroupID, e.PermissionItemOrder, f.PermissionItemName "
 
         ListAllMenu = ObjDB.List(SQL, ObjCnn)
@@ -246,7 +246,7 @@ Partial Public Class FrameMenu
     End Function
 
     Private Function ListMenuItemBySystemFeature(ByVal ObjCnn As MySqlConnection, ByVal ObjDB As CDBUtil) As DataTable
-        Dim dtMenu, dtProduct, dtCheckerSystem, dtProperty, dtLinkOtherSys As DataTable
+        Dim dtMenu, dtProduct, dtMultiBranch, dtProperty, dtLinkOtherSys As DataTable
         Dim i As Integer
         Dim SqlCmd, strExceptionCheckerSystem, strExceptionNotCheckerSystem, strRemovePermission As String
         Dim staffRole As Integer
@@ -285,12 +285,12 @@ Partial Public Class FrameMenu
         SqlCmd = "Select Distinct HasCheckerSystem From ProductLevel Where HasCheckerSystem <> 0 "
         dtProduct = ObjDB.List(SqlCmd, ObjCnn)
         For i = 0 To dtProduct.Rows.Count - 1
-            Dim tmp As Object
-            tmp = dtProduct.Rows(i)("HasCheckerSystem")
-            If tmp = 2 OrElse tmp = 1 Then
+            Dim checkerSystemType As Object
+            checkerSystemType = dtProduct.Rows(i)("HasCheckerSystem")
+            If checkerSystemType = 2 OrElse checkerSystemType = 1 Then
                 strExceptionCheckerSystem = ""
             Else
-                If tmp = 3 Then
+                If checkerSystemType = 3 Then
                     strExceptionNotCheckerSystem = ""
                 End If
             End If
@@ -348,10 +348,10 @@ Partial Public Class FrameMenu
 
         'check multi-branch
         SqlCmd = "Select * From Property "
-        dtCheckerSystem = ObjDB.List(SqlCmd, ObjCnn)
+        dtMultiBranch = ObjDB.List(SqlCmd, ObjCnn)
 
         ' Reads only the first Property row. An empty Property table throws here.
-        If dtCheckerSystem.Rows(0)("MultiBranch") = 0 Then
+        If dtMultiBranch.Rows(0)("MultiBranch") = 0 Then
             strRemovePermission = "15105,15108"
             RemoveThesePermissionIDFromDataTable(dtMenu, strRemovePermission)
         End If
